@@ -68,12 +68,10 @@ Namespace My
         End Property
 
         ''' <summary>
-        ''' The attribute names the create and dispose methods that the per-window properties below
-        ''' are built around.
+        ''' The per-window properties below are written out and built around the create and dispose
+        ''' methods.
         ''' </summary>
-        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never), _
-         Global.Microsoft.VisualBasic.MyGroupCollection( _
-            "System.Windows.Window", "Create__Instance__", "Dispose__Instance__", "My.MyWpfExtenstionModule.Windows")> _
+        <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Never)> _
         Friend NotInheritable Class MyWindows
 
             ''' <summary>
