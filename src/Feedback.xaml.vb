@@ -83,6 +83,8 @@ Class Feedback
             Case "5"
                 dict.Source = New Uri("Translations/Italian.xaml", UriKind.Relative)
             Case "6"
+                dict.Source = New Uri("Translations/Polish.xaml", UriKind.Relative)
+            Case "7"
                 dict.Source = New Uri("Translations/Romanian.xaml", UriKind.Relative)
         End Select
         Me.Window_Feedback.Resources.MergedDictionaries.Add(dict)
