@@ -57,11 +57,8 @@ Public Class MainWindow
             Dim Info As System.IO.FileInfo
             arg = Application.Current.Properties("ArbitraryArgName").ToString
             Me.Image_Main.Source = New BitmapImage(New Uri(arg, UriKind.Absolute))
-            ' Width and Height are in 1/96-inch units, so they equal pixel counts only for 96 dpi
-            ' files. A 3000-pixel-wide file at 300 dpi reports 960. Assigning the Double to
-            ' Integer rounds to the nearest whole number.
-            W = Image_Main.Source.Width
-            H = Image_Main.Source.Height
+            W = CType(Image_Main.Source, BitmapSource).PixelWidth
+            H = CType(Image_Main.Source, BitmapSource).PixelHeight
             Info = New System.IO.FileInfo(arg)
             FilePath = arg
             FileDimensions = W.ToString & "x" & H.ToString
@@ -270,8 +267,8 @@ Public Class MainWindow
             'Show Image with animations
             Image_Main.BeginAnimation(Image.OpacityProperty, Get_FadeOutAnimation())
             Image_Main.Source = New BitmapImage(New Uri(FilesList.Item(ImageIndex), UriKind.Absolute))
-            W = Image_Main.Source.Width
-            H = Image_Main.Source.Height
+            W = CType(Image_Main.Source, BitmapSource).PixelWidth
+            H = CType(Image_Main.Source, BitmapSource).PixelHeight
             FileDimensions = W.ToString & "x" & H.ToString
             Image_Main.BeginAnimation(Image.OpacityProperty, Get_FadeInAnimation())
         End If
@@ -294,8 +291,8 @@ Public Class MainWindow
                 Me.Image_Main.Source = New BitmapImage(New Uri(OpenDialog.FileName, UriKind.Absolute))
                 With OpenDialog
                     Dim W As Integer, H As Integer, Info As System.IO.FileInfo
-                    W = Image_Main.Source.Width
-                    H = Image_Main.Source.Height
+                    W = CType(Image_Main.Source, BitmapSource).PixelWidth
+                    H = CType(Image_Main.Source, BitmapSource).PixelHeight
                     Info = New System.IO.FileInfo(OpenDialog.FileName)
                     FilePath = OpenDialog.FileName
                     FileDimensions = W.ToString & "x" & H.ToString
@@ -347,8 +344,8 @@ Public Class MainWindow
             'Show Image with animations
             Image_Main.BeginAnimation(Image.OpacityProperty, Get_FadeOutAnimation())
             Image_Main.Source = New BitmapImage(New Uri(FilesList.Item(ImageIndex), UriKind.Absolute))
-            W = Image_Main.Source.Width
-            H = Image_Main.Source.Height
+            W = CType(Image_Main.Source, BitmapSource).PixelWidth
+            H = CType(Image_Main.Source, BitmapSource).PixelHeight
             FileDimensions = W.ToString & "x" & H.ToString
             Image_Main.BeginAnimation(Image.OpacityProperty, Get_FadeInAnimation())
         End If
@@ -378,7 +375,8 @@ Public Class MainWindow
     Private Sub Button_Rotate_Click(sender As Object, e As RoutedEventArgs)
         Dim ImageAngle As Integer = 0
 
-        Dim Transform As New RotateTransform(0)
+        Dim Transform As RotateTransform = TryCast(Me.Image_Main.RenderTransform, RotateTransform)
+        If Transform Is Nothing Then Transform = New RotateTransform(0)
         ImageAngle = Transform.Angle + 90
         Transform = New RotateTransform(ImageAngle)
         Me.Image_Main.RenderTransform = Transform
@@ -473,8 +471,8 @@ Public Class MainWindow
             FilePath = TempInput
 
             'Get Info about Image file
-            Dim W As Integer = Image_Main.Source.Width
-            Dim H As Integer = Image_Main.Source.Height
+            Dim W As Integer = CType(Image_Main.Source, BitmapSource).PixelWidth
+            Dim H As Integer = CType(Image_Main.Source, BitmapSource).PixelHeight
             Dim Info As System.IO.FileInfo = New System.IO.FileInfo(FilePath)
             FilePath = FilePath
             FileDimensions = W.ToString & "x" & H.ToString
