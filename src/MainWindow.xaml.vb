@@ -590,15 +590,20 @@ Public Class MainWindow
         Dim Version As Version = Name.Version
         Dim Latest As String = ""
 
-        Dim latestxml As String = "http://updates.example/metroviewer/latest.xml"
+        Dim latestxml As String = "https://updates.example/metroviewer/latest.xml"
         Dim xmlDoc As New XmlDocument()
         Dim readerSettings As New XmlReaderSettings()
         ' A downloaded document containing a DOCTYPE is rejected with an XmlException instead of
         ' having its DTD processed.
         readerSettings.DtdProcessing = DtdProcessing.Prohibit
-        Using reader As XmlReader = XmlReader.Create(latestxml, readerSettings)
-            xmlDoc.Load(reader)
-        End Using
+        Try
+            Using reader As XmlReader = XmlReader.Create(latestxml, readerSettings)
+                xmlDoc.Load(reader)
+            End Using
+        Catch ex As Exception
+            ' Offline or no feed: the check is skipped so the viewer still starts.
+            Exit Sub
+        End Try
         Dim xmlnode As XmlNodeList = xmlDoc.SelectNodes("/version/latest")
         Dim node As XmlNode
         ' If several latest nodes exist, the last one's first child wins.
@@ -607,7 +612,8 @@ Public Class MainWindow
         Next
 
         Dim AssemblyVersion As String = "v" & Version.ToString
-        If Not AssemblyVersion = Latest Then
+        Dim Newest As Version = Nothing
+        If Not (AssemblyVersion = Latest OrElse (System.Version.TryParse(Latest.TrimStart("v"c), Newest) AndAlso Version > Newest)) Then
             Dim msg As String = "Do you want to Download MetroViewer " & Latest.ToString & "?"
             Dim cp As String = "New Version of MetroViewer is Available!"
             Dim button As MessageBoxButton = MessageBoxButton.YesNo
@@ -616,7 +622,7 @@ Public Class MainWindow
                 Case MessageBoxResult.Yes
                     ' Opens the download page through the shell in the same way; nothing is
                     ' downloaded by this code.
-                    System.Diagnostics.Process.Start(New ProcessStartInfo("http://downloads.example/metroviewer/"))
+                    System.Diagnostics.Process.Start(New ProcessStartInfo("https://downloads.example/metroviewer/"))
                     MessageBox.Show("Your Download will start soon! Thanks for using MetroViewer!")
                 Case MessageBoxResult.No
             End Select

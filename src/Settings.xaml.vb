@@ -111,7 +111,7 @@ Public Class Settings
         Dim CurrentVersion As Version = assemblyName.Version
         Dim LatestVersion As String = ""
 
-        Dim UpdateUrl As String = "http://www.harborlight.example/metroviewer/latest.xml"
+        Dim UpdateUrl As String = "https://www.harborlight.example/metroviewer/latest.xml"
         Dim fields As XmlNode
         Dim fieldlist As XmlNodeList
         Dim xmlDoc As XmlDocument = New XmlDocument
@@ -124,11 +124,16 @@ Public Class Settings
         Dim readerSettings As XmlReaderSettings = New XmlReaderSettings
         ' A feed that contains a DTD raises an XmlException instead of being processed.
         readerSettings.DtdProcessing = DtdProcessing.Prohibit
-        ' The feed is fetched synchronously on the UI thread. Network and parse errors propagate
-        ' out of this method.
-        Using reader As XmlReader = XmlReader.Create(UpdateUrl, readerSettings)
-            xmlDoc.Load(reader)
-        End Using
+        ' The feed is fetched synchronously on the UI thread. A network or parse error ends the
+        ' check with a message.
+        Try
+            Using reader As XmlReader = XmlReader.Create(UpdateUrl, readerSettings)
+                xmlDoc.Load(reader)
+            End Using
+        Catch ex As Exception
+            MessageBox.Show("Could not check for updates!")
+            Exit Sub
+        End Try
         fieldlist = xmlDoc.SelectNodes("/version/latest")
 
         ' If the feed holds several latest nodes, the last one wins.
@@ -137,7 +142,8 @@ Public Class Settings
         Next
 
         versions = "v" + CurrentVersion.ToString
-        If versions = LatestVersion Then
+        Dim Latest As Version = Nothing
+        If versions = LatestVersion OrElse (Version.TryParse(LatestVersion.TrimStart("v"c), Latest) AndAlso CurrentVersion > Latest) Then
             MessageBox.Show("You have the latest Version of MetroViewer (v" + CurrentVersion.ToString + ") installed!")
         Else
             mess = "Do you want to Download MetroViewer " + LatestVersion.ToString + "?"
@@ -147,7 +153,7 @@ Public Class Settings
 
             Select Case MessageBox.Show(mess, cap, btn, icn)
                 Case MessageBoxResult.Yes
-                    System.Diagnostics.Process.Start(New ProcessStartInfo("http://www.deviantart.com/download/174270419/"))
+                    System.Diagnostics.Process.Start(New ProcessStartInfo("https://www.deviantart.com/download/174270419/"))
                     MessageBox.Show("Your Download will start soon! Thanks for using MetroViewer!")
                 Case MessageBoxResult.No
             End Select

@@ -51,7 +51,7 @@ Public Class ProjectFileTests
     Public Sub UpdateFeedStandInNamesTheBuiltVersion()
         Dim built As Version = AssemblyName.GetAssemblyName(Path.Combine(Src, "bin", "Debug", "net48", "MetroViewer.exe")).Version
         For Each fileName In {"MainWindow.xaml.vb", "Settings.xaml.vb"}
-            Dim feed As Match = Regex.Match(File.ReadAllText(Path.Combine(Src, fileName)), """http://[^/""]+/([^""]+latest\.xml)""")
+            Dim feed As Match = Regex.Match(File.ReadAllText(Path.Combine(Src, fileName)), """https://[^/""]+/([^""]+latest\.xml)""")
             Dim readerSettings As New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit}
             Dim xmlDoc As New XmlDocument()
             Using reader As XmlReader = XmlReader.Create(Path.Combine(Root, "stubs", feed.Groups(1).Value), readerSettings)
