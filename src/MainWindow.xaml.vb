@@ -27,8 +27,8 @@ Public Class MainWindow
     ''' </summary>
     Public PinStatus As Boolean = True
     ''' <summary>
-    ''' This is a position in the list that Back and Next build. It starts at -1, so the first Next
-    ''' shows entry 0 and the first Back wraps to the last entry.
+    ''' The shown file's position in the list that Back and Next build on each press. A file that
+    ''' is not listed gives -1, so Next shows entry 0 and Back wraps to the last entry.
     ''' </summary>
     Private ImageIndex As Integer = -1
     ''' <summary>
@@ -241,17 +241,18 @@ Public Class MainWindow
 
             'List all Images in current Folder to FilesList() Array
             Dir = New DirectoryInfo(FolderPath)
-            ' Files are grouped by pattern in FilesEXT order, so "a.png" comes after "z.jpg". The
-            ' list is rebuilt on every press, so files added or removed between presses shift
-            ' which picture an index points to.
+            ' Files are grouped by pattern in FilesEXT order, so "a.png" comes after "z.jpg".
             For x = 0 To 8
                 File = Dir.GetFiles(FilesEXT(x))
                 For Each i As FileInfo In File
-                    FilesList.Add(i.FullName)
+                    ' "*.jpe" also matches .jpeg files, so each file is listed once.
+                    If Not FilesList.Contains(i.FullName) Then FilesList.Add(i.FullName)
                 Next
             Next
+            If FilesList.Count = 0 Then Exit Sub
 
             'Decrease ImageIndex
+            ImageIndex = FilesList.IndexOf(FilePath)
             ImageIndex -= 1
 
             'Go to last item, if Index is lower than First item of FilesList() Array
@@ -324,11 +325,14 @@ Public Class MainWindow
             For x = 0 To 8
                 File = Dir.GetFiles(FilesEXT(x))
                 For Each i As FileInfo In File
-                    FilesList.Add(i.FullName)
+                    ' "*.jpe" also matches .jpeg files, so each file is listed once.
+                    If Not FilesList.Contains(i.FullName) Then FilesList.Add(i.FullName)
                 Next
             Next
+            If FilesList.Count = 0 Then Exit Sub
 
             'Increase ImageIndex
+            ImageIndex = FilesList.IndexOf(FilePath)
             ImageIndex += 1
 
             'Return to first item, if Index is larger than last item of FilesList() Array
