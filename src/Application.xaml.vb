@@ -10,7 +10,7 @@ Class Application
         If e.Args IsNot Nothing AndAlso e.Args.Count > 0 Then
             ' Only the first argument is kept, and anything reading Properties must use this exact
             ' key.
-            Me.Properties("ArbitraryArgName") = e.Args(0)
+            Me.Properties("StartupFileName") = e.Args(0)
         End If
 
 

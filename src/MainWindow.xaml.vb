@@ -50,12 +50,12 @@ Public Class MainWindow
 
         ' The launch path must be absolute; a relative one makes the Uri constructor throw
         ' UriFormatException.
-        If (Application.Current.Properties("ArbitraryArgName") IsNot Nothing) Then
+        If (Application.Current.Properties("StartupFileName") IsNot Nothing) Then
             Dim arg As String
             Dim W As Integer
             Dim H As Integer
             Dim Info As System.IO.FileInfo
-            arg = Application.Current.Properties("ArbitraryArgName").ToString
+            arg = Application.Current.Properties("StartupFileName").ToString
             Me.Image_Main.Source = New BitmapImage(New Uri(arg, UriKind.Absolute))
             W = CType(Image_Main.Source, BitmapSource).PixelWidth
             H = CType(Image_Main.Source, BitmapSource).PixelHeight
