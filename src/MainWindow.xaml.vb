@@ -425,10 +425,10 @@ Public Class MainWindow
     End Function
 
     ''' <summary>
-    ''' Handles presses anywhere in the window, not only the info panel. Buttons mark the press
-    ''' handled, so clicking them does not start a drag.
+    ''' Handles presses anywhere in the window. Buttons mark the press handled, so clicking them
+    ''' does not start a drag.
     ''' </summary>
-    Private Sub StackPanel_Info_MouseLeftButtonDown(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseLeftButtonDown
+    Private Sub Window_Main_MouseLeftButtonDown(sender As Object, e As MouseButtonEventArgs) Handles Me.MouseLeftButtonDown
         Me.DragMove()
     End Sub
 
@@ -460,12 +460,12 @@ Public Class MainWindow
         End If
     End Sub
 
-    Private Sub Image_Main_PreviewDragOver(sender As Object, e As DragEventArgs) Handles Me.PreviewDragOver
+    Private Sub Window_Main_PreviewDragOver(sender As Object, e As DragEventArgs) Handles Me.PreviewDragOver
         ' Every drag is accepted here; whether the data is usable is found out only on drop.
         e.Effects = DragDropEffects.All
     End Sub
 
-    Private Sub Image_Main_PreviewDrop(sender As Object, e As DragEventArgs) Handles Me.PreviewDrop
+    Private Sub Window_Main_PreviewDrop(sender As Object, e As DragEventArgs) Handles Me.PreviewDrop
         Try
             Dim TempInput As String
             ' Only the first dropped item is used. Any failure here, such as data that is not a
@@ -608,10 +608,10 @@ Public Class MainWindow
             ' Offline or no feed: the check is skipped so the viewer still starts.
             Exit Sub
         End Try
-        Dim xmlnode As XmlNodeList = xmlDoc.SelectNodes("/version/latest")
+        Dim nodelist As XmlNodeList = xmlDoc.SelectNodes("/version/latest")
         Dim node As XmlNode
         ' If several latest nodes exist, the last one's first child wins.
-        For Each node In xmlnode
+        For Each node In nodelist
             Latest = node.ChildNodes.Item(0).InnerText
         Next
 
