@@ -290,19 +290,17 @@ Public Class MainWindow
             'If user selects a file, then open it
             If (.ShowDialog = True) Then
                 Me.Image_Main.Source = New BitmapImage(New Uri(OpenDialog.FileName, UriKind.Absolute))
-                With OpenDialog
-                    Dim W As Integer, H As Integer, Info As System.IO.FileInfo
-                    W = CType(Image_Main.Source, BitmapSource).PixelWidth
-                    H = CType(Image_Main.Source, BitmapSource).PixelHeight
-                    Info = New System.IO.FileInfo(OpenDialog.FileName)
-                    FilePath = OpenDialog.FileName
-                    FileDimensions = W.ToString & "x" & H.ToString
-                    FileSize = Get_FileSize(Info.Length)
-                    FileExtension = Info.Extension
-                    TextBlock_FileName.Text = Path.GetFileName(.FileName)
-                    ' Setting FolderPath here is what lets Back and Next work after an open.
-                    FolderPath = Path.GetDirectoryName(.FileName)
-                End With
+                Dim W As Integer, H As Integer, Info As System.IO.FileInfo
+                W = CType(Image_Main.Source, BitmapSource).PixelWidth
+                H = CType(Image_Main.Source, BitmapSource).PixelHeight
+                Info = New System.IO.FileInfo(OpenDialog.FileName)
+                FilePath = OpenDialog.FileName
+                FileDimensions = W.ToString & "x" & H.ToString
+                FileSize = Get_FileSize(Info.Length)
+                FileExtension = Info.Extension
+                TextBlock_FileName.Text = Path.GetFileName(.FileName)
+                ' Setting FolderPath here is what lets Back and Next work after an open.
+                FolderPath = Path.GetDirectoryName(.FileName)
             End If
         End With
     End Sub
@@ -446,7 +444,6 @@ Public Class MainWindow
 
     Private Sub StackPanel_Tools_MouseEnter(sender As Object, e As MouseEventArgs) Handles StackPanel_Tools.MouseEnter
         If Me.PinStatus = False Then
-            Get_FadeInAnimation()
             Me.StackPanel_Tools.BeginAnimation(StackPanel.OpacityProperty, Get_FadeInAnimation)
             Me.Ellipse_Glow.BeginAnimation(System.Windows.Shapes.Ellipse.OpacityProperty, Get_FadeInAnimation)
         End If
@@ -454,7 +451,6 @@ Public Class MainWindow
 
     Private Sub StackPanel_Tools_MouseLeave(sender As Object, e As MouseEventArgs) Handles StackPanel_Tools.MouseLeave
         If Me.PinStatus = False Then
-            Get_FadeOutAnimation()
             Me.StackPanel_Tools.BeginAnimation(StackPanel.OpacityProperty, Get_FadeOutAnimation)
             Me.Ellipse_Glow.BeginAnimation(System.Windows.Shapes.Ellipse.OpacityProperty, Get_FadeOutAnimation)
         End If
@@ -478,7 +474,6 @@ Public Class MainWindow
             Dim W As Integer = CType(Image_Main.Source, BitmapSource).PixelWidth
             Dim H As Integer = CType(Image_Main.Source, BitmapSource).PixelHeight
             Dim Info As System.IO.FileInfo = New System.IO.FileInfo(FilePath)
-            FilePath = FilePath
             FileDimensions = W.ToString & "x" & H.ToString
             FileSize = Get_FileSize(Info.Length)
             FileExtension = Info.Extension
@@ -544,12 +539,10 @@ Public Class MainWindow
     Private Sub SetLanguageDictionary()
 
         Dim CurrentTranslationFile As New ResourceDictionary
-        Dim Language As Integer
-        Language = My.Settings.Language
 
         ' Values 0 to 7 each select a file. Any other value merges an empty dictionary, leaving
         ' the keys to be found elsewhere or not at all.
-        Select Case Language
+        Select Case My.Settings.Language
 
             Case 0 'Czech
                 CurrentTranslationFile.Source = New Uri("Translations/Czech.xaml", UriKind.Relative)
@@ -634,7 +627,6 @@ Public Class MainWindow
     End Sub
 
     Private Sub Hide_Tooltip()
-        Get_FadeOutAnimation()
         TextBlock_Tooltip.BeginAnimation(TextBlock.OpacityProperty, Get_FadeOutAnimation)
     End Sub
 
