@@ -29,14 +29,14 @@ Class Feedback
         sb.Append("mailto:feedback@developer.example")
         Dim index As Integer = ComboBox_Feedback_Subject.SelectedIndex
         Dim subject As String
-        Select index
-            Case "0"
+        Select Case index
+            Case 0
                 subject = "Feedbacks"
-            Case "1"
+            Case 1
                 subject = "Bug Reports"
-            Case "2"
+            Case 2
                 subject = "Suggestions"
-            Case "3"
+            Case 3
                 subject = "Other"
         End Select
         sb.Append("?subject=MetroViewer: " + subject)
@@ -69,22 +69,22 @@ Class Feedback
     End Sub
     Private Sub SetLanguageDictionary()
         Dim dict As New ResourceDictionary()
-        Select My.Settings.Language
-            Case "0"
+        Select Case My.Settings.Language
+            Case 0
                 dict.Source = New Uri("Translations/Czech.xaml", UriKind.Relative)
-            Case "1"
+            Case 1
                 dict.Source = New Uri("Translations/English.xaml", UriKind.Relative)
-            Case "2"
+            Case 2
                 dict.Source = New Uri("Translations/Finnish.xaml", UriKind.Relative)
-            Case "3"
+            Case 3
                 dict.Source = New Uri("Translations/French.xaml", UriKind.Relative)
-            Case "4"
+            Case 4
                 dict.Source = New Uri("Translations/Indonesian.xaml", UriKind.Relative)
-            Case "5"
+            Case 5
                 dict.Source = New Uri("Translations/Italian.xaml", UriKind.Relative)
-            Case "6"
+            Case 6
                 dict.Source = New Uri("Translations/Polish.xaml", UriKind.Relative)
-            Case "7"
+            Case 7
                 dict.Source = New Uri("Translations/Romanian.xaml", UriKind.Relative)
         End Select
         Me.Window_Feedback.Resources.MergedDictionaries.Add(dict)

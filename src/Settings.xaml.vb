@@ -57,42 +57,42 @@ Public Class Settings
         ' cases and the saved setting. Index 1 has no translator, and an index outside 0 to 7
         ' leaves the credits as they were.
         Select Case Me.ComboBox_Languages.SelectedIndex
-            Case "0"
+            Case 0
                 Me.Run_TranslatorsName.Text = "Moonpetal"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://moonpetal.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "1"
+            Case 1
                 Me.Run_TranslatorsName.Text = ""
                 ' Opacity 0 hides the credit line but keeps its layout space.
                 Me.TextBlock_Credits.Opacity = 0
 
-            Case "2"
+            Case 2
                 Me.Run_TranslatorsName.Text = "Copperleaf"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://copperleaf.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "3"
+            Case 3
                 Me.Run_TranslatorsName.Text = "Meadowlark"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://meadowlark.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "4"
+            Case 4
                 Me.Run_TranslatorsName.Text = "Stonebridge"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://stonebridge.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "5"
+            Case 5
                 Me.Run_TranslatorsName.Text = "Harborlight"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://www.harborlight.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "6"
+            Case 6
                 Me.Run_TranslatorsName.Text = "Tidewater"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://tidewater.example/")
                 Me.TextBlock_Credits.Opacity = 1
 
-            Case "7"
+            Case 7
                 Me.Run_TranslatorsName.Text = "Quillfeather"
                 Me.Hyperlink_Credits.NavigateUri = New Uri("http://quillfeather.example/")
                 Me.TextBlock_Credits.Opacity = 1
