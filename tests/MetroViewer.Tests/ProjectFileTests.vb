@@ -18,7 +18,7 @@ Public Class ProjectFileTests
     Private Shared Function LanguageMap(fileName As String) As SortedDictionary(Of Integer, String)
         Dim map As New SortedDictionary(Of Integer, String)
         Dim code As String = File.ReadAllText(Path.Combine(Src, fileName))
-        For Each m As Match In Regex.Matches(code, "Case ""?(\d+)""?[^\n]*\s+\w+\.Source = New Uri\(""Translations/(\w+)\.xaml""")
+        For Each m As Match In Regex.Matches(code, "Case (\d+)[^\n]*\s+\w+\.Source = New Uri\(""Translations/(\w+)\.xaml""")
             map(CInt(m.Groups(1).Value)) = m.Groups(2).Value
         Next
         Return map
